@@ -1,0 +1,4 @@
+Partial Class exportarReporte
+    Inherits System.Web.UI.Page
+
+End Class
