@@ -74,6 +74,7 @@ Inherits FormularioASPX
     End Sub
 
     Protected Sub imbBuscar_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles imbBuscar.Click
+        s_estadoInicial()
         If Me.m_obj_formulario.a_enu_estadoFormulario = enu_estadoFormulario.normal Then
             Me.s_enlazarGrilla(sender, New CommandEventArgs("ActualizaGrilla", Me.m_obj_formulario.f_str_obtenerFiltro))
             m_obj_formulario.Focus()
@@ -82,7 +83,6 @@ Inherits FormularioASPX
             a_int_idRegistroSeleccionado = 0
             s_llenarInformacion()
         End If
-        s_estadoInicial()
     End Sub
 
     Protected Sub imbNuevo_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles imbNuevo.Click

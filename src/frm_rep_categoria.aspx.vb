@@ -46,6 +46,7 @@ Partial Public Class frm_rep_categoria
     End Sub
 
     Protected Sub imbBuscar_Click(sender As Object, e As ImageClickEventArgs) Handles imbBuscar.Click
+        s_estadoInicial()
         If m_obj_formulario.a_enu_estadoFormulario = enu_estadoFormulario.Buscar Then
             s_enlazarGrilla(sender, New CommandEventArgs("ActualizaGrilla", m_obj_formulario.f_str_obtenerFiltro))
             m_obj_formulario.Focus()
@@ -56,7 +57,6 @@ Partial Public Class frm_rep_categoria
             a_int_idRegistroSeleccionado = 0
             s_llenarInformacion()
         End If
-        s_estadoInicial()
     End Sub
     Protected Sub imbNuevo_Click(sender As Object, e As ImageClickEventArgs) Handles imbNuevo.Click
 

@@ -94,6 +94,7 @@ Public Class frm_rep_opcionReporte
     End Sub
 
     Protected Sub imbBuscar_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles imbBuscar.Click
+        s_estadoInicial()
         If m_obj_formulario.a_enu_estadoFormulario = enu_estadoFormulario.noEditar Then
             Call s_enlazarGrilla(sender, New CommandEventArgs("ActualizaGrilla", m_obj_formulario.f_str_obtenerFiltro))
             m_obj_formulario.Focus()
@@ -103,7 +104,6 @@ Public Class frm_rep_opcionReporte
 
             Call s_llenarInformacion()
         End If
-        s_estadoInicial()
     End Sub
 
     Protected Sub imbNuevo_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles imbNuevo.Click

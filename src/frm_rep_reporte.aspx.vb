@@ -104,6 +104,8 @@ Partial Class frm_rep_reporte
     ''' <remarks></remarks>
     Protected Sub imbBuscar_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) _
     Handles imbBuscar.Click
+        'se establece como estado inicial para la transaccion
+        s_estadoInicial()
         'si el formulario esta en modo busqueda se busca, sino lo switchea a este 
         If m_obj_formulario.a_enu_estadoFormulario = enu_estadoFormulario.BUSCAR Then
             s_enlazarGrilla(sender, New System.Web.UI.WebControls.CommandEventArgs("ActualizaGrilla", _
@@ -115,8 +117,6 @@ Partial Class frm_rep_reporte
             a_int_idRegistroSeleccionado = 0
             s_llenarInformacion()
         End If
-        'se establece como estado inicial para la transaccion
-        s_estadoInicial()
 
     End Sub
 
@@ -284,7 +284,7 @@ Partial Class frm_rep_reporte
 
         m_obj_formulario.a_bln_puedeBuscar = imbBuscar.Enabled
 
-        IIf(Not Me.IsPostBack, imbImprimir.OnClientClick = "javascript: popup_ventanaNuevo('" & m_str_tabla & "','imp');return false;", imbImprimir.OnClientClick = imbImprimir.OnClientClick)
+        If Not Me.IsPostBack Then imbImprimir.OnClientClick = "javascript: popup_ventanaNuevo('" & m_str_tabla & "','imp');return false;"
         If web.f_bln_empresaActualEsHoja() Then
             imbNuevo.Enabled = seg_permiso.f_bln_tienePermiso(Split(Split(Request.RawUrl, "/")(Request.RawUrl.Split("/").Length - 1), ".aspx")(0), "crear")
             imbCompartir.Enabled = seg_permiso.f_bln_tienePermiso(Split(Split(Request.RawUrl, "/")(Request.RawUrl.Split("/").Length - 1), ".aspx")(0), "compartir")

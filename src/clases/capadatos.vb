@@ -109,7 +109,7 @@ Namespace Global.capadatos.samm_datos
             a_str_campo = p_str_tabla.Substring(4)
             m_int_idUsuario = p_int_idUsuario
             If p_int_id = 0 Then Exit Sub
-            Dim l_dtt As DataTable = conexion.f_dtt_consultar("select * from " & a_str_tabla & " where id=@p0", p_int_id)
+            Dim l_dtt As DataTable = conexion.f_dtt_consultar("select * from " & a_str_tabla & " where id=@p0 and active=1", p_int_id)
             If l_dtt.Rows.Count = 0 Then Exit Sub
             With l_dtt.Rows(0)
                 a_int_id = p_int_id

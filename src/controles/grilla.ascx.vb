@@ -58,7 +58,8 @@ Namespace Global.samm_controles
                 If l_dtc_columna.ColumnName <> "id" Then
                     Dim l_bfd_columna As New BoundField
                     l_bfd_columna.DataField = l_dtc_columna.ColumnName
-                    l_bfd_columna.HeaderText = l_dtc_columna.ColumnName
+                    'el título de la columna es su etiqueta en res_metadata (tabla_columna), si la tiene
+                    l_bfd_columna.HeaderText = If(CStr(GetGlobalResourceObject("res_metadata", IO.Path.GetFileNameWithoutExtension(Request.Path) & "_" & l_dtc_columna.ColumnName)), l_dtc_columna.ColumnName)
                     l_bfd_columna.SortExpression = l_dtc_columna.ColumnName
                     grv_datos.Columns.Add(l_bfd_columna)
                 End If
@@ -104,6 +105,7 @@ Namespace Global.samm_controles
             'la misma columna otra vez invierte el orden
             ViewState("descendente") = CStr(Session("columna_Ordenar")) = e.SortExpression AndAlso Not CBool(If(ViewState("descendente"), False))
             Session("columna_Ordenar") = e.SortExpression
+            grv_datos.PageIndex = 0
             grv_datos.SelectedIndex = -1
             a_int_valorSeleccionado = 0
             s_mostrar()
