@@ -18,6 +18,10 @@ Public Class BarraTests
         l_nav.Seleccionar("Compras")
         l_nav.Evento("ctl00$cph_barra$barraHerramientas$rpt_items$ctl00$lnk_item", "")
         Assert.DoesNotContain("notas.txt", l_nav.Texto)
+        'la confirmación de eliminar reemplaza al control en el popup
+        l_nav.Clic(Navegador.Botones & "imbEliminar")
+        Assert.Contains("¿Está seguro de eliminar el registro seleccionado?", l_nav.Texto)
+        Assert.DoesNotContain("ful_archivo", l_nav.Html)
     End Sub
 
     <Fact>

@@ -29,9 +29,9 @@ Public Class MantenimientoTests
         Assert.Contains("<td>Ventas</td><td>CAT01</td>", l_nav.Texto)
         'ordenar vuelve a la primera página, por la columna elegida; otra vez, al revés
         l_nav.Evento(Navegador.Grilla, "Sort$categoria_codigo")
-        Assert.Matches("Select\$0'\)"">Select</a></td><td>Ventas</td><td>CAT01</td>", l_nav.Texto)
+        Assert.Matches("Select\$0'\)"">Seleccionar</a></td><td>Ventas</td><td>CAT01</td>", l_nav.Texto)
         l_nav.Evento(Navegador.Grilla, "Sort$categoria_codigo")
-        Assert.Matches("Select\$0'\)"">Select</a></td><td>Tesorería</td><td>CAT11</td>", l_nav.Texto)
+        Assert.Matches("Select\$0'\)"">Seleccionar</a></td><td>Tesorería</td><td>CAT11</td>", l_nav.Texto)
     End Sub
 
     <Fact>

@@ -46,7 +46,7 @@ Public Class Navegador
 
     ''' <summary>Elige en la grilla la fila que muestra el texto</summary>
     Public Sub Seleccionar(ByVal fila As String)
-        Dim l_mat As Match = Regex.Match(Texto, "Select\$(\d+)'\)"">Select</a></td><td>" & Regex.Escape(fila) & "<")
+        Dim l_mat As Match = Regex.Match(Texto, "Select\$(\d+)'\)"">Seleccionar</a></td><td>" & Regex.Escape(fila) & "<")
         Assert.True(l_mat.Success, fila & " no está en la grilla")
         Evento(Grilla, "Select$" & l_mat.Groups(1).Value)
     End Sub

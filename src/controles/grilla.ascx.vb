@@ -54,6 +54,10 @@ Namespace Global.samm_controles
             ViewState("datos") = p_dtt_datos
             If Not p_bln_mantenerPagina Then grv_datos.PageIndex = 0
             grv_datos.Columns.Clear()
+            Dim l_cfd_seleccionar As New CommandField
+            l_cfd_seleccionar.ShowSelectButton = True
+            l_cfd_seleccionar.SelectText = "Seleccionar"
+            grv_datos.Columns.Add(l_cfd_seleccionar)
             For Each l_dtc_columna As DataColumn In p_dtt_datos.Columns
                 If l_dtc_columna.ColumnName <> "id" Then
                     Dim l_bfd_columna As New BoundField

@@ -2,7 +2,7 @@
 <%@ Page Inherits="samm_web.stubs_ingresar" %>
 <!DOCTYPE html>
 <html>
-<head><title>Ingresar</title></head>
+<head><meta charset="utf-8" /><title>Ingresar</title></head>
 <body>
     <form id="form1" runat="server">
         <asp:DropDownList ID="ddl_usuario" runat="server" DataTextField="usuario" DataValueField="id" />

@@ -1,7 +1,7 @@
 <%@ Page Inherits="samm_web.forms_rep_rep_indicadorSM" %>
 <!DOCTYPE html>
 <html>
-<head runat="server"><title>SAMM</title></head>
+<head runat="server"><meta charset="utf-8" /><title>SAMM</title></head>
 <body>
 <form id="form1" runat="server">
     <asp:ScriptManager ID="scm_general" runat="server" EnablePartialRendering="false" />
