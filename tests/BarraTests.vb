@@ -15,7 +15,7 @@ Public Class BarraTests
         Assert.Contains("<li>notas.txt</li>", l_nav.Texto)
         'otro registro no tiene ese archivo
         l_nav.Enviar(Navegador.Popup & "btn_aceptar", "Aceptar")
-        l_nav.Seleccionar("Compras")
+        l_nav.Seleccionar("Logística")
         l_nav.Evento("ctl00$cph_barra$barraHerramientas$rpt_items$ctl00$lnk_item", "")
         Assert.DoesNotContain("notas.txt", l_nav.Texto)
         'la confirmación de eliminar reemplaza al control en el popup

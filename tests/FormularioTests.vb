@@ -44,15 +44,18 @@ Public Class FormularioTests
     End Sub
 
     <Fact>
-    Public Sub NuevoInsertaElRegistro()
-        Dim l_nav As New Navegador("forms/rep/rep_campoReporte.aspx")
-        l_nav.Seleccionar("Cliente")
+    Public Sub NuevoInsertaElRegistroEnLaEmpresaActual()
+        Dim l_nav As New Navegador("forms/rep/rep_categoria.aspx")
+        l_nav.Seleccionar("Cartera")
         l_nav.Clic(Navegador.Botones & "imbNuevo")
         Assert.Equal("", l_nav.Valor("txt_nombre"))
-        l_nav.Enviar(Campo("rep_campoReporte", "txt_nombre"), "Ciudad", Campo("rep_campoReporte", "txt_codigo"), "CAM90",
-                     Campo("rep_campoReporte", "btn_guardar"), "Guardar")
-        Assert.Matches("grv_seleccionado"">\s*<td>.*</td><td>Ciudad</td><td>CAM90</td>", l_nav.Texto)
-        Assert.Equal("Ciudad", l_nav.Valor("txt_nombre"))
+        l_nav.Enviar(Campo("rep_categoria", "txt_nombre"), "Proyectos", Campo("rep_categoria", "txt_codigo"), "CAT05B",
+                     Campo("rep_categoria", "btn_guardar"), "Guardar")
+        Assert.Matches("grv_seleccionado"">\s*<td>.*</td><td>Proyectos</td><td>CAT05B</td>", l_nav.Texto)
+        Assert.Equal("Proyectos", l_nav.Valor("txt_nombre"))
+        'la otra empresa no lo ve
+        l_nav = New Navegador("forms/rep/rep_categoria.aspx", "3")
+        Assert.DoesNotContain("Proyectos", l_nav.Texto)
     End Sub
 
     <Fact>
