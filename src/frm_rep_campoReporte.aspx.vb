@@ -41,7 +41,7 @@ Inherits FormularioASPX
 
     Protected Sub Page_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
         'Identificamos la tabla que se esta ejecutando y se isertará como titulo
-        m_str_tabla = Split(Split(Me.Request.RawUrl, "/")(Me.Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0)
+        m_str_tabla = Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0)
 
         'Inicializamos los controles
         s_inicializarControles()
@@ -190,12 +190,12 @@ Inherits FormularioASPX
 
 
         'Identificamos si la tabla que se esta ejecutando y se isertará como titulo
-        m_bln_puedeEliminar = sel.f_bln_tienePermiso(Split(Split(Me.Request.RawUrl, "/")(Me.Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "eliminar")
+        m_bln_puedeEliminar = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "eliminar")
 
 
-        Me.imbImprimir.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.RawUrl, "/")(Me.Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "imprimir")
-        Me.imbExportar.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.RawUrl, "/")(Me.Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "exportar")
-        Me.imbBuscar.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.RawUrl, "/")(Me.Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "buscar")
+        Me.imbImprimir.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "imprimir")
+        Me.imbExportar.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "exportar")
+        Me.imbBuscar.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "buscar")
 
         Me.m_obj_formulario.a_bln_puedeBuscar = Me.imbBuscar.Enabled
         If Not Me.IsPostBack Then Me.imbImprimir.OnClientClick = "javascript: popup_ventanaNuevo('" & m_str_tabla & "','imp');return false;"
@@ -203,24 +203,24 @@ Inherits FormularioASPX
         'La empresa actual en la raiz, entonces se pueden crear empresas nuevas y compartirlas
         If web.f_bln_empresaActualEsHoja() Then
 
-            Me.imbNuevo.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.RawUrl, "/")(Me.Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "crear")
-            Me.imbCompartir.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.RawUrl, "/")(Me.Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "compartir")
+            Me.imbNuevo.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "crear")
+            Me.imbCompartir.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "compartir")
         Else
             If Aplicacion.f_bol_tablaMultiempresa("rep_campoReporte") Then
                 Me.imbNuevo.Enabled = False
             Else
-                Me.imbNuevo.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.RawUrl, "/")(Me.Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "crear")
-                Me.imbCompartir.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.RawUrl, "/")(Me.Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "compartir")
+                Me.imbNuevo.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "crear")
+                Me.imbCompartir.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "compartir")
             End If
 
         End If
 
         Me.imbDuplicar.ToolTip = web.f_str_textoDesdeArchivoRecurso("res_controles", "duplicar")
-        Me.imbDuplicar.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.RawUrl, "/")(Me.Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "duplicar")
+        Me.imbDuplicar.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "duplicar")
         Me.m_obj_formulario.a_bln_puedeCrear = Me.imbNuevo.Enabled
 
         Me.imbCompartir.OnClientClick = "javascript: popup_ventanaNuevo('" & m_str_tabla & "','com');return false;"
-        Me.m_obj_formulario.a_bln_puedeEditar = sel.f_bln_tienePermiso(Split(Split(Me.Request.RawUrl, "/")(Me.Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "editar")
+        Me.m_obj_formulario.a_bln_puedeEditar = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "editar")
 
         'Parametrizamos el botón para girar la pagina
         If web.f_bol_formularioHorizontal() Then
@@ -230,7 +230,7 @@ Inherits FormularioASPX
         End If
 
         'Agregamos la funcionalidad para que el link funcione
-        Me.imbAyuda.OnClientClick = "window.open('" & web.f_str_sitioWeb() & "/ayuda/indice/ayuda.aspx?frm=" & Split(Split(Me.Request.RawUrl, "/")(Me.Request.RawUrl.Split("/"c).Length - 1), "?")(0) & " ','_blank','');return false;"
+        Me.imbAyuda.OnClientClick = "window.open('" & web.f_str_sitioWeb() & "/ayuda/indice/ayuda.aspx?frm=" & Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), "?")(0) & " ','_blank','');return false;"
 
 
         'Asignamos las funconalidades a los botones
@@ -330,7 +330,7 @@ Inherits FormularioASPX
         Try
             met.Invoke(ctr, New Object() {Me.a_int_idRegistroSeleccionado})
         Catch ex As Exception
-            Throw New Exception("Error no controlado: " & ex.InnerException.Message, ex.InnerException)
+            Throw New Exception("Error no controlado: " & If(ex.InnerException, ex).Message, If(ex.InnerException, ex))
         End Try
 
 
@@ -594,7 +594,7 @@ Inherits FormularioASPX
         'Asignamos un filtro si viene por URL
         If Me.Request.QueryString("qry") <> "" Then
             If griPrincipal.a_str_filtro <> "" Then griPrincipal.a_str_filtro &= " and "
-            griPrincipal.a_str_filtro &= Me.Request.QueryString("qry")
+            griPrincipal.a_str_filtro &= web.f_str_filtroUrl(Me.Request.QueryString("qry"))
         End If
 
     End Sub

@@ -25,7 +25,7 @@ Partial Public Class frm_rep_categoria
     End Property
 #Region "Eventos de Página"
     Protected Sub Page_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
-        m_str_tabla = Split(Request.RawUrl.Split("/"c)(Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0)
+        m_str_tabla = Split(Request.Path.Split("/"c)(Request.Path.Split("/"c).Length - 1), ".aspx")(0)
         s_inicializarControles()
         '>nombre del popup que se debe usar, este debe estar en el master
         popup = popupInterno
@@ -149,39 +149,39 @@ Partial Public Class frm_rep_categoria
     Sub s_inicializarBotones()
         Dim l_obj_seguridad As New Seguridad
         l_obj_seguridad.s_setPermisos(CInt(web.f_str_rolActual))
-        m_bln_puedeEliminar = l_obj_seguridad.f_bln_tienePermiso(Split(Request.RawUrl.Split("/"c)(Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "eliminar")
+        m_bln_puedeEliminar = l_obj_seguridad.f_bln_tienePermiso(Split(Request.Path.Split("/"c)(Request.Path.Split("/"c).Length - 1), ".aspx")(0), "eliminar")
         m_obj_formulario.a_bln_puedeCrear = imbNuevo.Visible
-        imbImprimir.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Request.RawUrl.Split("/"c)(Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "imprimir")
-        imbExportar.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Request.RawUrl.Split("/"c)(Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "exportar")
-        imbBuscar.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Request.RawUrl.Split("/"c)(Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "buscar")
+        imbImprimir.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Request.Path.Split("/"c)(Request.Path.Split("/"c).Length - 1), ".aspx")(0), "imprimir")
+        imbExportar.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Request.Path.Split("/"c)(Request.Path.Split("/"c).Length - 1), ".aspx")(0), "exportar")
+        imbBuscar.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Request.Path.Split("/"c)(Request.Path.Split("/"c).Length - 1), ".aspx")(0), "buscar")
         m_obj_formulario.a_bln_puedeBuscar = imbBuscar.Enabled
         If Me.IsPostBack = False Then imbImprimir.OnClientClick = "javascript: popup_ventanaNuevo('" & m_str_tabla & "','imp');return false;"
 
         If web.f_bln_empresaActualEsHoja() Then
             'crear, compartir
-            imbNuevo.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Request.RawUrl.Split("/"c)(Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "crear")
-            imbCompartir.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Request.RawUrl.Split("/"c)(Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "compartir")
+            imbNuevo.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Request.Path.Split("/"c)(Request.Path.Split("/"c).Length - 1), ".aspx")(0), "crear")
+            imbCompartir.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Request.Path.Split("/"c)(Request.Path.Split("/"c).Length - 1), ".aspx")(0), "compartir")
         Else
             If Aplicacion.f_bol_tablaMultiempresa("rep_categoria") Then
                 imbNuevo.Enabled = False
             Else
-                imbNuevo.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Request.RawUrl.Split("/"c)(Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "crear")
-                imbCompartir.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Request.RawUrl.Split("/"c)(Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "compartir")
+                imbNuevo.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Request.Path.Split("/"c)(Request.Path.Split("/"c).Length - 1), ".aspx")(0), "crear")
+                imbCompartir.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Request.Path.Split("/"c)(Request.Path.Split("/"c).Length - 1), ".aspx")(0), "compartir")
             End If
         End If
 
         imbDuplicar.ToolTip = web.f_str_textoDesdeArchivoRecurso("res_controles", "duplicar")
-        imbDuplicar.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Request.RawUrl.Split("/"c)(Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "duplicar")
-        m_obj_formulario.a_bln_puedeCrear = imbNuevo.Visible
+        imbDuplicar.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Request.Path.Split("/"c)(Request.Path.Split("/"c).Length - 1), ".aspx")(0), "duplicar")
+        m_obj_formulario.a_bln_puedeCrear = imbNuevo.Enabled
         imbCompartir.OnClientClick = "javascript: popup_ventanaNuevo('" & m_str_tabla & "','com');return false;"
-        m_obj_formulario.a_bln_puedeEditar = l_obj_seguridad.f_bln_tienePermiso(Split(Request.RawUrl.Split("/"c)(Request.RawUrl.Split("/"c).Length - 1), ".aspx")(0), "editar")
+        m_obj_formulario.a_bln_puedeEditar = l_obj_seguridad.f_bln_tienePermiso(Split(Request.Path.Split("/"c)(Request.Path.Split("/"c).Length - 1), ".aspx")(0), "editar")
         If web.f_bol_formularioHorizontal Then
             imbGirar.ImageUrl = "~/images/botones/girarV.gif"
         Else
             imbGirar.ImageUrl = "~/images/botones/girarH.gif"
         End If
         'se muestra la ayuda
-        imbAyuda.OnClientClick = "window.open('" & web.f_str_sitioWeb() & "/ayuda/indice/ayuda.aspx?frm=" & Request.RawUrl.Split("/"c)(Request.RawUrl.Split("/"c).Length - 1).Split("?"c)(0) & " ','_blank','');return false;"
+        imbAyuda.OnClientClick = "window.open('" & web.f_str_sitioWeb() & "/ayuda/indice/ayuda.aspx?frm=" & Request.Path.Split("/"c)(Request.Path.Split("/"c).Length - 1).Split("?"c)(0) & " ','_blank','');return false;"
         imbColumnas.OnClientClick = "javascript: popup_ventanaNuevo('" & m_str_tabla & "','col');return false;"
 
     End Sub
@@ -247,7 +247,7 @@ Partial Public Class frm_rep_categoria
         Try
             l_obj_metodos.Invoke(l_obj_ctl, New Object() {a_int_idRegistroSeleccionado})
         Catch ex As Exception
-            Throw New Exception("Error no controlado: " & ex.InnerException.Message, ex.InnerException)
+            Throw New Exception("Error no controlado: " & If(ex.InnerException, ex).Message, If(ex.InnerException, ex))
         End Try
     End Sub
     Sub s_crearViews()
@@ -448,7 +448,7 @@ Partial Public Class frm_rep_categoria
             If griPrincipal.a_str_filtro <> "" Then
                 griPrincipal.a_str_filtro &= " and "
             End If
-            griPrincipal.a_str_filtro &= Me.Request.QueryString("qry")
+            griPrincipal.a_str_filtro &= web.f_str_filtroUrl(Me.Request.QueryString("qry"))
         End If
     End Sub
 #End Region

@@ -59,7 +59,7 @@ Public Class frm_rep_opcionReporte
 
     Protected Sub Page_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
         'Se asigna el nombre de la tabla
-        Me.m_str_tabla = Split(Me.Request.RawUrl.Split("/"C)(Me.Request.RawUrl.Split("/"C).Length - 1), ".aspx")(0)
+        Me.m_str_tabla = Split(Me.Request.Path.Split("/"C)(Me.Request.Path.Split("/"C).Length - 1), ".aspx")(0)
 
         '''''''''''''''''''''''''''''''''''''''''''''''''
         'métodos propios de la ventana
@@ -192,11 +192,11 @@ Public Class frm_rep_opcionReporte
 
         l_obj_seguridad.s_setPermisos(CInt(web.f_str_rolActual))
 
-        m_bln_puedeEliminar = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.RawUrl.Split("/"C)(Me.Request.RawUrl.Split("/"C).Length - 1), ".aspx")(0), "eliminar")
+        m_bln_puedeEliminar = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.Path.Split("/"C)(Me.Request.Path.Split("/"C).Length - 1), ".aspx")(0), "eliminar")
 
-        imbImprimir.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.RawUrl.Split("/"C)(Me.Request.RawUrl.Split("/"C).Length - 1), ".aspx")(0), "imprimir")
-        imbExportar.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.RawUrl.Split("/"C)(Me.Request.RawUrl.Split("/"C).Length - 1), ".aspx")(0), "exportar")
-        imbBuscar.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.RawUrl.Split("/"C)(Me.Request.RawUrl.Split("/"C).Length - 1), ".aspx")(0), "buscar")
+        imbImprimir.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.Path.Split("/"C)(Me.Request.Path.Split("/"C).Length - 1), ".aspx")(0), "imprimir")
+        imbExportar.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.Path.Split("/"C)(Me.Request.Path.Split("/"C).Length - 1), ".aspx")(0), "exportar")
+        imbBuscar.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.Path.Split("/"C)(Me.Request.Path.Split("/"C).Length - 1), ".aspx")(0), "buscar")
         m_obj_formulario.a_bln_puedeBuscar = imbBuscar.Enabled
 
         If Not IsPostBack Then
@@ -204,25 +204,25 @@ Public Class frm_rep_opcionReporte
         End If
 
         If web.f_bln_empresaActualEsHoja Then
-            imbNuevo.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.RawUrl.Split("/"C)(Me.Request.RawUrl.Split("/"C).Length - 1), ".aspx")(0), "crear")
-            imbCompartir.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.RawUrl.Split("/"C)(Me.Request.RawUrl.Split("/"C).Length - 1), ".aspx")(0), "compartir")
+            imbNuevo.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.Path.Split("/"C)(Me.Request.Path.Split("/"C).Length - 1), ".aspx")(0), "crear")
+            imbCompartir.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.Path.Split("/"C)(Me.Request.Path.Split("/"C).Length - 1), ".aspx")(0), "compartir")
         Else
             If aplicacion.f_bol_tablaMultiempresa("rep_opcionReporte") Then
                 'Las tablas multiempresa no se pueden crear en una empresa NO hoja
                 imbNuevo.Enabled = False
             Else
-                imbNuevo.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.RawUrl.Split("/"C)(Me.Request.RawUrl.Split("/"C).Length - 1), ".aspx")(0), "crear")
-                imbCompartir.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.RawUrl.Split("/"C)(Me.Request.RawUrl.Split("/"C).Length - 1), ".aspx")(0), "compartir")
+                imbNuevo.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.Path.Split("/"C)(Me.Request.Path.Split("/"C).Length - 1), ".aspx")(0), "crear")
+                imbCompartir.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.Path.Split("/"C)(Me.Request.Path.Split("/"C).Length - 1), ".aspx")(0), "compartir")
             End If
         End If
 
         imbDuplicar.ToolTip = web.f_str_textoDesdeArchivoRecurso("res_controles", "duplicar")
-        imbDuplicar.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.RawUrl.Split("/"C)(Me.Request.RawUrl.Split("/"C).Length - 1), ".aspx")(0), "duplicar")
+        imbDuplicar.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.Path.Split("/"C)(Me.Request.Path.Split("/"C).Length - 1), ".aspx")(0), "duplicar")
 
         m_obj_formulario.a_bln_puedeCrear = imbNuevo.Enabled
         imbCompartir.OnClientClick = "javascript: popup_ventanaNuevo('" & m_str_tabla & "','com');return false;"
 
-        m_obj_formulario.a_bln_puedeEditar = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.RawUrl.Split("/"C)(Me.Request.RawUrl.Split("/"C).Length - 1), ".aspx")(0), "editar")
+        m_obj_formulario.a_bln_puedeEditar = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.Path.Split("/"C)(Me.Request.Path.Split("/"C).Length - 1), ".aspx")(0), "editar")
 
         If web.f_bol_formularioHorizontal() Then
             imbGirar.ImageUrl = "~/images/botones/girarV.gif"
@@ -230,7 +230,7 @@ Public Class frm_rep_opcionReporte
             imbGirar.ImageUrl = "~/images/botones/girarH.gif"
         End If
 
-        imbAyuda.OnClientClick = "window.open('" & web.f_str_sitioWeb() & "/ayuda/indice/ayuda.aspx?frm=" & Me.Request.RawUrl.Split("/"C)(Me.Request.RawUrl.Split("/"C).Length - 1).Split("?"C)(0) & " ','_blank','');return false;"
+        imbAyuda.OnClientClick = "window.open('" & web.f_str_sitioWeb() & "/ayuda/indice/ayuda.aspx?frm=" & Me.Request.Path.Split("/"C)(Me.Request.Path.Split("/"C).Length - 1).Split("?"C)(0) & " ','_blank','');return false;"
 
         imbColumnas.OnClientClick = "javascript: popup_ventanaNuevo('" & m_str_tabla & "','col');return false;"
 
@@ -313,7 +313,7 @@ Public Class frm_rep_opcionReporte
         Try
             l_obj_metodoEnlazar.Invoke(l_controlActualView, New Object() {a_int_idRegistroSeleccionado})
         Catch ex As Exception
-            Throw New Exception("Error no controlado: " & ex.InnerException.Message, ex.InnerException)
+            Throw New Exception("Error no controlado: " & If(ex.InnerException, ex).Message, If(ex.InnerException, ex))
         End Try
 
     End Sub
@@ -551,7 +551,7 @@ Public Class frm_rep_opcionReporte
                 griPrincipal.a_str_filtro &= " and "
             End If
 
-            griPrincipal.a_str_filtro &= Request.QueryString("qry")
+            griPrincipal.a_str_filtro &= web.f_str_filtroUrl(Request.QueryString("qry"))
 
         End If
 

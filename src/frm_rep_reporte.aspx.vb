@@ -48,7 +48,7 @@ Partial Class frm_rep_reporte
     ''' <remarks>En esta primera etapa se inicializan los controles que definen la estructura de la pagina</remarks>
     Protected Sub Page_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
         'se inicializa el control
-        m_str_tabla = Split(Split(Request.RawUrl, "/")(Request.RawUrl.Split("/").Length - 1), ".aspx")(0)
+        m_str_tabla = Split(Split(Request.Path, "/")(Request.Path.Split("/").Length - 1), ".aspx")(0)
         s_inicializarControles()
         popup = popupInterno
     End Sub
@@ -274,35 +274,35 @@ Partial Class frm_rep_reporte
 
         seg_permiso.s_setPermisos(CType(web.f_str_rolActual(), Integer))
 
-        m_bln_puedeEliminar = seg_permiso.f_bln_tienePermiso(Split(Split(Request.RawUrl, "/")(Request.RawUrl.Split("/").Length - 1), ".aspx")(0), "eliminar")
+        m_bln_puedeEliminar = seg_permiso.f_bln_tienePermiso(Split(Split(Request.Path, "/")(Request.Path.Split("/").Length - 1), ".aspx")(0), "eliminar")
 
         'estados de retorno transparente
         m_obj_formulario.a_bln_puedeCrear = imbNuevo.Visible
-        imbImprimir.Enabled = seg_permiso.f_bln_tienePermiso(Split(Split(Request.RawUrl, "/")(Request.RawUrl.Split("/").Length - 1), ".aspx")(0), "imprimir")
-        imbExportar.Enabled = seg_permiso.f_bln_tienePermiso(Split(Split(Request.RawUrl, "/")(Request.RawUrl.Split("/").Length - 1), ".aspx")(0), "exportar")
-        imbBuscar.Enabled = seg_permiso.f_bln_tienePermiso(Split(Split(Request.RawUrl, "/")(Request.RawUrl.Split("/").Length - 1), ".aspx")(0), "buscar")
+        imbImprimir.Enabled = seg_permiso.f_bln_tienePermiso(Split(Split(Request.Path, "/")(Request.Path.Split("/").Length - 1), ".aspx")(0), "imprimir")
+        imbExportar.Enabled = seg_permiso.f_bln_tienePermiso(Split(Split(Request.Path, "/")(Request.Path.Split("/").Length - 1), ".aspx")(0), "exportar")
+        imbBuscar.Enabled = seg_permiso.f_bln_tienePermiso(Split(Split(Request.Path, "/")(Request.Path.Split("/").Length - 1), ".aspx")(0), "buscar")
 
         m_obj_formulario.a_bln_puedeBuscar = imbBuscar.Enabled
 
         If Not Me.IsPostBack Then imbImprimir.OnClientClick = "javascript: popup_ventanaNuevo('" & m_str_tabla & "','imp');return false;"
         If web.f_bln_empresaActualEsHoja() Then
-            imbNuevo.Enabled = seg_permiso.f_bln_tienePermiso(Split(Split(Request.RawUrl, "/")(Request.RawUrl.Split("/").Length - 1), ".aspx")(0), "crear")
-            imbCompartir.Enabled = seg_permiso.f_bln_tienePermiso(Split(Split(Request.RawUrl, "/")(Request.RawUrl.Split("/").Length - 1), ".aspx")(0), "compartir")
+            imbNuevo.Enabled = seg_permiso.f_bln_tienePermiso(Split(Split(Request.Path, "/")(Request.Path.Split("/").Length - 1), ".aspx")(0), "crear")
+            imbCompartir.Enabled = seg_permiso.f_bln_tienePermiso(Split(Split(Request.Path, "/")(Request.Path.Split("/").Length - 1), ".aspx")(0), "compartir")
         Else
             If Aplicacion.f_bol_tablaMultiempresa("rep_reporte") Then
                 imbNuevo.Enabled = False
             Else
-                imbNuevo.Enabled = seg_permiso.f_bln_tienePermiso(Split(Split(Request.RawUrl, "/")(Request.RawUrl.Split("/").Length - 1), ".aspx")(0), "crear")
-                imbCompartir.Enabled = seg_permiso.f_bln_tienePermiso(Split(Split(Request.RawUrl, "/")(Request.RawUrl.Split("/").Length - 1), ".aspx")(0), "compartir")
+                imbNuevo.Enabled = seg_permiso.f_bln_tienePermiso(Split(Split(Request.Path, "/")(Request.Path.Split("/").Length - 1), ".aspx")(0), "crear")
+                imbCompartir.Enabled = seg_permiso.f_bln_tienePermiso(Split(Split(Request.Path, "/")(Request.Path.Split("/").Length - 1), ".aspx")(0), "compartir")
             End If
         End If
         'se carga el texto del tooltip de duplicar, ya que este campo en la base de datos es copiar
         imbDuplicar.ToolTip = web.f_str_textoDesdeArchivoRecurso("res_controles", "duplicar")
-        imbDuplicar.Enabled = seg_permiso.f_bln_tienePermiso(Split(Split(Request.RawUrl, "/")(Request.RawUrl.Split("/").Length - 1), ".aspx")(0), "duplicar")
-        m_obj_formulario.a_bln_puedeCrear = imbNuevo.Visible
+        imbDuplicar.Enabled = seg_permiso.f_bln_tienePermiso(Split(Split(Request.Path, "/")(Request.Path.Split("/").Length - 1), ".aspx")(0), "duplicar")
+        m_obj_formulario.a_bln_puedeCrear = imbNuevo.Enabled
 
         imbCompartir.OnClientClick = "javascript: popup_ventanaNuevo('" & m_str_tabla & "','com');return false;"
-        m_obj_formulario.a_bln_puedeEditar = seg_permiso.f_bln_tienePermiso(Split(Split(Request.RawUrl, "/")(Request.RawUrl.Split("/").Length - 1), ".aspx")(0), "editar")
+        m_obj_formulario.a_bln_puedeEditar = seg_permiso.f_bln_tienePermiso(Split(Split(Request.Path, "/")(Request.Path.Split("/").Length - 1), ".aspx")(0), "editar")
 
         If web.f_bol_formularioHorizontal() Then
             imbGirar.ImageUrl = "~/images/botones/girarV.gif"
@@ -310,7 +310,7 @@ Partial Class frm_rep_reporte
             imbGirar.ImageUrl = "~/images/botones/girarH.gif"
         End If
         imbAyuda.OnClientClick = "window.open('" & web.f_str_sitioWeb & "/ayuda/indice/ayuda.aspx?frm=" & _
-                                 Split(Split(Request.RawUrl, "/")(Request.RawUrl.Split("/").Length - 1), "?")(0) & _
+                                 Split(Split(Request.Path, "/")(Request.Path.Split("/").Length - 1), "?")(0) & _
                                  " ','_blank','');return false;"
 
         imbColumnas.OnClientClick = "javascript: popup_ventanaNuevo('" & m_str_tabla & "','col');return false;"
@@ -412,7 +412,7 @@ Partial Class frm_rep_reporte
         Try
             nfo_information.Invoke(obj_control, New Object() {a_int_idRegistroSeleccionado})
         Catch exc_Exception As Exception
-            Throw New Exception("Error no controlado: " & exc_Exception.InnerException.Message, exc_Exception.InnerException)
+            Throw New Exception("Error no controlado: " & If(exc_Exception.InnerException, exc_Exception).Message, If(exc_Exception.InnerException, exc_Exception))
         End Try
     End Sub
 
@@ -637,7 +637,7 @@ Partial Class frm_rep_reporte
         End If
         If Me.Request.QueryString("qry") <> "" Then
             If Me.griPrincipal.a_str_filtro <> "" Then Me.griPrincipal.a_str_filtro &= " and "
-            Me.griPrincipal.a_str_filtro &= Me.Request.QueryString("qry")
+            Me.griPrincipal.a_str_filtro &= web.f_str_filtroUrl(Me.Request.QueryString("qry"))
         End If
     End Sub
 

@@ -59,6 +59,10 @@ Public Class MantenimientoTests
         Assert.Contains("2 registros", l_nav.Texto)
         Assert.Contains("<td>Existencias</td>", l_nav.Texto)
         Assert.Contains("exportarDatos.aspx?tbl=rep_reporte&f=reporte_codigo>alt_39REP02alt_39", l_nav.Texto)
+        'una barra en la URL no cambia la tabla; lo que no es columna, operador y valor no es un filtro
+        l_nav.Abrir("forms/rep/rep_opcionReporte.aspx?qry=opcionReporte_codigo<>'A/B'")
+        Assert.Contains("<td>Exportar a PDF</td>", l_nav.Texto)
+        Assert.Throws(Of Sdk.TrueException)(Sub() l_nav.Abrir("forms/rep/rep_reporte.aspx?qry=1=1) or (1=1"))
     End Sub
 
     <Fact>
@@ -71,6 +75,8 @@ Public Class MantenimientoTests
         Next
         l_nav.Seleccionar("Exportar a PDF")
         Assert.False(l_nav.Habilitado("imbEliminar"))
+        Assert.Null(l_nav.Elemento("btn_guardar"))
+        l_nav.Abrir("forms/rep/rep_categoria.aspx?nuevo=1")
         Assert.Null(l_nav.Elemento("btn_guardar"))
         'empresa que no es hoja: no se crea en una tabla multiempresa, sí en otra
         l_nav = New Navegador("forms/rep/rep_categoria.aspx", "3")

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Text.RegularExpressions
 Imports capadatos.samm_datos
 
 Namespace Global.samm_logica
@@ -53,6 +54,18 @@ Namespace Global.samm_logica
                 p_ctl_control.RenderControl(l_htw)
                 Return l_stw.ToString
             End Using
+        End Function
+
+        ''' <summary>
+        ''' Filtro que llega por la URL: condiciones columna, operador y valor (número o texto entre comillas)
+        ''' unidas por and u or; otro texto no es un filtro.
+        ''' </summary>
+        Public Shared Function f_str_filtroUrl(ByVal p_str_filtro As String) As String
+            Const l_str_condicion As String = "[a-z_]\w*\s*(=|<>|!=|<=|>=|<|>|\s(not\s+)?like\s)\s*(-?\d+(\.\d+)?|'([^']|'')*')"
+            If Not Regex.IsMatch(p_str_filtro, "^\s*" & l_str_condicion & "(\s+(and|or)\s+" & l_str_condicion & ")*\s*$", RegexOptions.IgnoreCase) Then
+                Throw New ArgumentException("Filtro no válido: " & p_str_filtro)
+            End If
+            Return p_str_filtro
         End Function
 
         ''' <summary>Columnas de la grilla de la tabla: id, el nombre y el código</summary>
