@@ -263,10 +263,10 @@ Partial Public Class frm_rep_categoria
         Dim l_dtr_fila As DataRow
         Dim l_int_idtab As Integer
         '> busca el tab para agregarlo
-        l_dtt_detallesCarga = capadatos.samm_datos.gui_funcionalidad.f_dttgui_funcionalidades("id_tipofuncionalidad=" & CStr(3) & " and nombreControl='" & m_str_tabla.Replace("'", "''") & "'", "", "", "")
+        l_dtt_detallesCarga = capadatos.samm_datos.gui_funcionalidad.f_dttgui_funcionalidades("id_tipofuncionalidad=" & capadatos.GUI.enu_gui_tipoRegistro.TabForm & " and nombreControl='" & m_str_tabla.Replace("'", "''") & "'", "", "", "")
         If l_dtt_detallesCarga.Rows.Count > 0 Then
             l_int_idtab = CInt(l_dtt_detallesCarga.Rows(0).Item("id"))
-            l_dtt_detallesCarga = capadatos.samm_datos.gui_funcionalidad.f_dttgui_funcionalidades("id_tipofuncionalidad=" & CStr(1) & " and id_funcionalidad=" & CStr(l_int_idtab), "orden", "", "")
+            l_dtt_detallesCarga = capadatos.samm_datos.gui_funcionalidad.f_dttgui_funcionalidades("id_tipofuncionalidad=" & capadatos.GUI.enu_gui_tipoRegistro.Tab & " and id_funcionalidad=" & CStr(l_int_idtab), "orden", "", "")
             'se agrega el primer view obligado que tiene la info de él
             'se existen más detalles, se crean los otros views
             m_mvw = New MultiView

@@ -320,7 +320,7 @@ Public Class frm_rep_opcionReporte
 
     Public Sub s_crearViews()
         Dim l_dtb_funcionalidad As DataTable
-        l_dtb_funcionalidad = capadatos.samm_datos.gui_funcionalidad.f_dttgui_funcionalidades("id_tipofuncionalidad=" & 3 & " and nombreControl='" & Me.m_str_tabla.Replace("'", "''") & "'", , , ) 'Construye el sql y ejecuta el llenado del datatable
+        l_dtb_funcionalidad = capadatos.samm_datos.gui_funcionalidad.f_dttgui_funcionalidades("id_tipofuncionalidad=" & capadatos.GUI.enu_gui_tipoRegistro.TabForm & " and nombreControl='" & Me.m_str_tabla.Replace("'", "''") & "'") 'Construye el sql y ejecuta el llenado del datatable
         Dim l_int_contador As Integer = 0
 
         If l_dtb_funcionalidad.Rows.Count > 0 Then
@@ -329,7 +329,7 @@ Public Class frm_rep_opcionReporte
             Dim l_int_idFuncionalidad As Integer = CInt(l_dtb_funcionalidad.Rows(0)("id"))
 
             Dim l_obj_view As View
-            l_dtb_funcionalidad = capadatos.samm_datos.gui_funcionalidad.f_dttgui_funcionalidades("id_tipofuncionalidad=" & 1 & " and id_funcionalidad=" & l_int_idFuncionalidad, "orden")
+            l_dtb_funcionalidad = capadatos.samm_datos.gui_funcionalidad.f_dttgui_funcionalidades("id_tipofuncionalidad=" & capadatos.GUI.enu_gui_tipoRegistro.Tab & " and id_funcionalidad=" & l_int_idFuncionalidad, "orden")
             m_mvw = New MultiView
 
             Dim l_obj_controlDinamico As Control

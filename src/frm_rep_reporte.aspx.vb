@@ -422,7 +422,7 @@ Partial Class frm_rep_reporte
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub s_crearViews()
-        Dim dta_funcionalidad As Data.DataTable = gui_funcionalidad.f_dttgui_funcionalidades("id_tipofuncionalidad=" & 3 & _
+        Dim dta_funcionalidad As Data.DataTable = gui_funcionalidad.f_dttgui_funcionalidades("id_tipofuncionalidad=" & capadatos.GUI.enu_gui_tipoRegistro.TabForm & _
                                     " and nombreControl='" & m_str_tabla.Replace("'", "''") & "'", "", "", "")
 
         'se recorre la tabla obteniendo los controles ascx que se deben cargar en el control tab
@@ -430,7 +430,7 @@ Partial Class frm_rep_reporte
         If dta_funcionalidad.Rows.Count > 0 Then
             Dim int_idFormulario As Integer = CType(dta_funcionalidad.Rows(0)("id"), Integer)
             'ahora obtengo las funcionalidades tipo 1, las secciones de mi formulario
-            dta_funcionalidad = gui_funcionalidad.f_dttgui_funcionalidades("id_tipofuncionalidad=" & 1 & _
+            dta_funcionalidad = gui_funcionalidad.f_dttgui_funcionalidades("id_tipofuncionalidad=" & capadatos.GUI.enu_gui_tipoRegistro.Tab & _
                                         " and id_funcionalidad=" & int_idFormulario, "orden", "", "")
             m_mvw = New MultiView
             For Each dtr_Fila As Data.DataRow In dta_funcionalidad.Rows
