@@ -170,7 +170,7 @@ Inherits FormularioASPX
 
     End Sub
 
-    Public Sub s_ordernarGrilla(ByVal sender As Object, ByVal e As EventArgs) Handles griPrincipal.Ordenar
+    Public Sub s_ordenarGrilla(ByVal sender As Object, ByVal e As EventArgs) Handles griPrincipal.Ordenar
         Me.s_estadoInicial()
     End Sub
     Public Sub s_paginarGrilla(ByVal sender As Object, ByVal e As EventArgs) Handles griPrincipal.Paginar

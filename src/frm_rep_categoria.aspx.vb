@@ -140,7 +140,7 @@ Partial Public Class frm_rep_categoria
         End If
 
     End Sub
-    Sub s_ordernarGrilla(ByVal sender As Object, ByVal e As EventArgs) Handles griPrincipal.Ordenar
+    Sub s_ordenarGrilla(ByVal sender As Object, ByVal e As EventArgs) Handles griPrincipal.Ordenar
         s_estadoInicial()
     End Sub
     Sub s_paginarGrilla(ByVal sender As Object, ByVal e As EventArgs) Handles griPrincipal.Paginar

@@ -179,7 +179,7 @@ Public Class frm_rep_opcionReporte
 
     End Sub
 
-    Public Sub s_ordernarGrilla(ByVal sender As Object, ByVal e As System.EventArgs) Handles griPrincipal.Ordenar
+    Public Sub s_ordenarGrilla(ByVal sender As Object, ByVal e As System.EventArgs) Handles griPrincipal.Ordenar
         Call s_estadoInicial()
     End Sub
 

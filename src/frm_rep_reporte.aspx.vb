@@ -223,7 +223,7 @@ Partial Class frm_rep_reporte
     ''' <param name="sender">Control que provoco la ejecucion del metodo</param>
     ''' <param name="e">Informacion adicional del evento</param>
     ''' <remarks></remarks>
-    Public Sub s_ordernarGrilla(ByVal sender As Object, ByVal e As System.EventArgs) Handles griPrincipal.Ordenar
+    Public Sub s_ordenarGrilla(ByVal sender As Object, ByVal e As System.EventArgs) Handles griPrincipal.Ordenar
         'se establece como estado inicial para la transaccion
         s_estadoInicial()
     End Sub

@@ -3,7 +3,7 @@ Imports Resources
 Partial Class forms_rep_rep_indicadorSM
     Inherits samm_web.FormularioASPX
     
-    Protected Sub Page_Init1(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
+    Protected Sub Page_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
         ' Set in Init so popup already refers to popup1 when Load handlers run.
         popup = popup1
     End Sub
