@@ -532,13 +532,13 @@ Inherits FormularioASPX
 
         'Obtenemos los labels que se presentaran en el popup
         Dim rm As System.Resources.ResourceManager
-        'Obtenemos el idioma actual para capturar los mensaje que le corresponden
-        Dim str_idioma As String = Me.Request.Url.Segments(Me.Request.Url.Segments.Length - 2).Substring(0, 3)
-        rm = New System.Resources.ResourceManager("Resources.res_etiquetas_" & str_idioma, System.Reflection.Assembly.Load("App_GlobalResources"))
+        'Obtenemos el módulo actual para capturar los mensajes que le corresponden
+        Dim str_modulo As String = Me.Request.Url.Segments(Me.Request.Url.Segments.Length - 2).Substring(0, 3)
+        rm = New System.Resources.ResourceManager("Resources.res_etiquetas_" & str_modulo, System.Reflection.Assembly.Load("App_GlobalResources"))
 
         popup.a_str_titulo = rm.GetString(p_str_comando.Split("|"c)(1))
 
-        popup.a_str_control = str_idioma & "/" & p_str_comando.Split("|"c)(1) & ".ascx"
+        popup.a_str_control = str_modulo & "/" & p_str_comando.Split("|"c)(1) & ".ascx"
         popup.a_bol_visible = True
 
     End Sub

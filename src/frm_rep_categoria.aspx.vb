@@ -399,12 +399,12 @@ Partial Public Class frm_rep_categoria
 #End Region
 #Region "Accion Barra de Herramientas"
     Private Sub s_accionBarra(ByVal p_str_comando As String)
-        Dim l_str_nombreTabla As String
+        Dim l_str_modulo As String
         Dim l_obj_recursos As System.Resources.ResourceManager
-        l_str_nombreTabla = Request.Url.Segments(Request.Url.Segments.Length - 2).Substring(0, 3)
-        l_obj_recursos = New System.Resources.ResourceManager("Resources.res_etiquetas_" & l_str_nombreTabla, System.Reflection.Assembly.Load("App_GlobalResources"))
+        l_str_modulo = Request.Url.Segments(Request.Url.Segments.Length - 2).Substring(0, 3)
+        l_obj_recursos = New System.Resources.ResourceManager("Resources.res_etiquetas_" & l_str_modulo, System.Reflection.Assembly.Load("App_GlobalResources"))
         popup.a_str_titulo = l_obj_recursos.GetString(p_str_comando.Split("|"c)(1))
-        popup.a_str_control = l_str_nombreTabla & "/" & p_str_comando.Split("|"c)(1) & ".ascx"
+        popup.a_str_control = l_str_modulo & "/" & p_str_comando.Split("|"c)(1) & ".ascx"
         popup.a_bol_visible = True
     End Sub
     Protected Sub popup_aceptar(ByVal sender As Object, ByVal e As EventArgs) Handles popupInterno.aceptar

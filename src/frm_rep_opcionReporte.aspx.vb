@@ -497,11 +497,11 @@ Public Class frm_rep_opcionReporte
     Private Sub s_accionBarra(ByVal p_str_comando As String)
         Dim l_res_etiquetas As ResourceManager
 
-        Dim l_str_idioma As String = Request.Url.Segments(Request.Url.Segments.Length - 2).Substring(0, 3)
-        l_res_etiquetas = New ResourceManager("Resources.res_etiquetas_" & l_str_idioma, Assembly.Load("App_GlobalResources"))
+        Dim l_str_modulo As String = Request.Url.Segments(Request.Url.Segments.Length - 2).Substring(0, 3)
+        l_res_etiquetas = New ResourceManager("Resources.res_etiquetas_" & l_str_modulo, Assembly.Load("App_GlobalResources"))
 
         popup.a_str_titulo = l_res_etiquetas.GetString(p_str_comando.Split("|"c)(1))
-        popup.a_str_control = l_str_idioma & "/" & p_str_comando.Split("|"c)(1) & ".ascx"
+        popup.a_str_control = l_str_modulo & "/" & p_str_comando.Split("|"c)(1) & ".ascx"
         popup.a_bol_visible = True
     End Sub
 

@@ -578,13 +578,13 @@ Partial Class frm_rep_reporte
     ''' <remarks></remarks>
     Private Sub s_accionBarra(ByVal p_str_comando As String)
         'se carga la referencia de los label de edicion de la pagina
-        Dim str_idioma As String = Request.Url.Segments(Request.Url.Segments.Length - 2).Substring(0, 3)
+        Dim str_modulo As String = Request.Url.Segments(Request.Url.Segments.Length - 2).Substring(0, 3)
 
         Dim rsc_paginaResources As New ResourceManager( _
-        "Resources.res_etiquetas_" & str_idioma, Assembly.Load("App_GlobalResources"))
+        "Resources.res_etiquetas_" & str_modulo, Assembly.Load("App_GlobalResources"))
 
         popup.a_str_titulo = rsc_paginaResources.GetString(p_str_comando.Split("|")(1))
-        popup.a_str_control = str_idioma & "/" & p_str_comando.Split("|")(1) & ".ascx"
+        popup.a_str_control = str_modulo & "/" & p_str_comando.Split("|")(1) & ".ascx"
         popup.a_str_parametro = Me.a_int_idRegistroSeleccionado
 
         popup.a_bol_visible = True
