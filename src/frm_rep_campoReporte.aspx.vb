@@ -185,17 +185,17 @@ Inherits FormularioASPX
 
 
         'Inicializamos los botones dependiento de los permisos
-        Dim sel As New Seguridad
-        sel.s_setPermisos(CInt(web.f_str_rolActual()))
+        Dim obj_seguridad As New Seguridad
+        obj_seguridad.s_setPermisos(CInt(web.f_str_rolActual()))
 
 
         'Identificamos si la tabla que se esta ejecutando y se isertará como titulo
-        m_bln_puedeEliminar = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "eliminar")
+        m_bln_puedeEliminar = obj_seguridad.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "eliminar")
 
 
-        Me.imbImprimir.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "imprimir")
-        Me.imbExportar.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "exportar")
-        Me.imbBuscar.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "buscar")
+        Me.imbImprimir.Enabled = obj_seguridad.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "imprimir")
+        Me.imbExportar.Enabled = obj_seguridad.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "exportar")
+        Me.imbBuscar.Enabled = obj_seguridad.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "buscar")
 
         Me.m_obj_formulario.a_bln_puedeBuscar = Me.imbBuscar.Enabled
         If Not Me.IsPostBack Then Me.imbImprimir.OnClientClick = "javascript: popup_ventanaNuevo('" & m_str_tabla & "','imp');return false;"
@@ -203,24 +203,24 @@ Inherits FormularioASPX
         'La empresa actual en la raiz, entonces se pueden crear empresas nuevas y compartirlas
         If web.f_bln_empresaActualEsHoja() Then
 
-            Me.imbNuevo.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "crear")
-            Me.imbCompartir.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "compartir")
+            Me.imbNuevo.Enabled = obj_seguridad.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "crear")
+            Me.imbCompartir.Enabled = obj_seguridad.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "compartir")
         Else
             If Aplicacion.f_bol_tablaMultiempresa("rep_campoReporte") Then
                 Me.imbNuevo.Enabled = False
             Else
-                Me.imbNuevo.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "crear")
-                Me.imbCompartir.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "compartir")
+                Me.imbNuevo.Enabled = obj_seguridad.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "crear")
+                Me.imbCompartir.Enabled = obj_seguridad.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "compartir")
             End If
 
         End If
 
         Me.imbDuplicar.ToolTip = web.f_str_textoDesdeArchivoRecurso("res_controles", "duplicar")
-        Me.imbDuplicar.Enabled = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "duplicar")
+        Me.imbDuplicar.Enabled = obj_seguridad.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "duplicar")
         Me.m_obj_formulario.a_bln_puedeCrear = Me.imbNuevo.Enabled
 
         Me.imbCompartir.OnClientClick = "javascript: popup_ventanaNuevo('" & m_str_tabla & "','com');return false;"
-        Me.m_obj_formulario.a_bln_puedeEditar = sel.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "editar")
+        Me.m_obj_formulario.a_bln_puedeEditar = obj_seguridad.f_bln_tienePermiso(Split(Split(Me.Request.Path, "/")(Me.Request.Path.Split("/"c).Length - 1), ".aspx")(0), "editar")
 
         'Parametrizamos el botón para girar la pagina
         If web.f_bol_formularioHorizontal() Then
@@ -287,28 +287,28 @@ Inherits FormularioASPX
         Dim rep_campoReporte As New capadatos.samm_datos.rep_campoReporte(Me.a_int_idRegistroSeleccionado, web.f_int_usuarioActual)
 
         celda.Controls.Add(New LiteralControl("<br/>"))
-        Dim Label1 As New Label
-        Dim Label2 As New Label
-        Label1.CssClass = "lbl_textoInformacion"
-        Label2.CssClass = "lbl_etiquetaInformacion"
-        Label2.Text = Resources.res_metadata.rep_camporeporte_camporeporte & ": "
-        Label1.Text = rep_campoReporte.a_str_campoReporte
+        Dim lbl_valor As New Label
+        Dim lbl_etiqueta As New Label
+        lbl_valor.CssClass = "lbl_textoInformacion"
+        lbl_etiqueta.CssClass = "lbl_etiquetaInformacion"
+        lbl_etiqueta.Text = Resources.res_metadata.rep_camporeporte_camporeporte & ": "
+        lbl_valor.Text = rep_campoReporte.a_str_campoReporte
 
-        celda.Controls.Add(Label2)
+        celda.Controls.Add(lbl_etiqueta)
         celda.Controls.Add(New LiteralControl("<br/>"))
-        celda.Controls.Add(Label1)
+        celda.Controls.Add(lbl_valor)
         celda.Controls.Add(New LiteralControl("<br/>"))
 
-        Label1 = New Label
-        Label2 = New Label
-        Label1.CssClass = "lbl_textoInformacion"
-        Label2.CssClass = "lbl_etiquetaInformacion"
-        Label2.Text = Resources.res_metadata.rep_camporeporte_camporeporte_codigo & ": "
-        Label1.Text = rep_campoReporte.a_str_campoReporte_codigo
+        lbl_valor = New Label
+        lbl_etiqueta = New Label
+        lbl_valor.CssClass = "lbl_textoInformacion"
+        lbl_etiqueta.CssClass = "lbl_etiquetaInformacion"
+        lbl_etiqueta.Text = Resources.res_metadata.rep_camporeporte_camporeporte_codigo & ": "
+        lbl_valor.Text = rep_campoReporte.a_str_campoReporte_codigo
 
-        celda.Controls.Add(Label2)
+        celda.Controls.Add(lbl_etiqueta)
         celda.Controls.Add(New LiteralControl("<br/>"))
-        celda.Controls.Add(Label1)
+        celda.Controls.Add(lbl_valor)
 
         rep_campoReporte = Nothing
 

@@ -338,7 +338,7 @@ Public Class frm_rep_opcionReporte
             Dim l_tbr_elementosView As TableRow
             Dim l_tbc_elementosView As TableCell
 
-            Dim l_img_cabeceraFormulario As Image
+            Dim l_img_pieFormulario As Image
 
             Dim l_dtr_pantallas As DataRow
 
@@ -387,9 +387,9 @@ Public Class frm_rep_opcionReporte
                 l_tbr_elementosView = New TableRow
                 l_tbc_elementosView = New TableCell
 
-                l_img_cabeceraFormulario = New Image
-                l_img_cabeceraFormulario.ImageUrl = "../../images/interfaz/pieFormIzq.png"
-                l_tbc_elementosView.Controls.Add(l_img_cabeceraFormulario)
+                l_img_pieFormulario = New Image
+                l_img_pieFormulario.ImageUrl = "../../images/interfaz/pieFormIzq.png"
+                l_tbc_elementosView.Controls.Add(l_img_pieFormulario)
                 l_tbc_elementosView.HorizontalAlign = HorizontalAlign.Left
                 l_tbc_elementosView.Width = New Unit(8, UnitType.Pixel)
 
@@ -401,9 +401,9 @@ Public Class frm_rep_opcionReporte
                 l_tbr_elementosView.Controls.Add(l_tbc_elementosView)
 
                 l_tbc_elementosView = New TableCell
-                l_img_cabeceraFormulario = New Image
-                l_img_cabeceraFormulario.ImageUrl = "../../images/interfaz/pieFormDer.png"
-                l_tbc_elementosView.Controls.Add(l_img_cabeceraFormulario)
+                l_img_pieFormulario = New Image
+                l_img_pieFormulario.ImageUrl = "../../images/interfaz/pieFormDer.png"
+                l_tbc_elementosView.Controls.Add(l_img_pieFormulario)
                 l_tbc_elementosView.HorizontalAlign = HorizontalAlign.Right
                 l_tbc_elementosView.Width = New Unit(8, UnitType.Pixel)
 
@@ -511,10 +511,10 @@ Public Class frm_rep_opcionReporte
             If CType(e, CommandEventArgs).CommandName = "aceptarConfirmar" AndAlso CType(e, CommandEventArgs).CommandArgument = "eliminar" Then
                 'Cuando se aceptó una eliminación
                 Dim l_str_resultado As String = ""
-                Dim l_obj_objeto As New capadatos.samm_datos.rep_opcionReporte(web.f_int_usuarioActual())
-                l_obj_objeto.a_int_id = a_int_idRegistroSeleccionado
-                l_obj_objeto.a_bol_active = False
-                l_str_resultado = l_obj_objeto.f_strActivar()
+                Dim l_obj_registro As New capadatos.samm_datos.rep_opcionReporte(web.f_int_usuarioActual())
+                l_obj_registro.a_int_id = a_int_idRegistroSeleccionado
+                l_obj_registro.a_bol_active = False
+                l_str_resultado = l_obj_registro.f_strActivar()
                 If l_str_resultado <> "" Then
                     Throw New Exception(l_str_resultado)
                 End If

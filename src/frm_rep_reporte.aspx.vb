@@ -367,7 +367,7 @@ Partial Class frm_rep_reporte
         tbr_fila = New TableRow
         Dim tbc_columna As TableCell
         tbc_columna = New TableCell
-        Dim dta_tablaPrincipal As rep_reporte = _
+        Dim obj_registro As rep_reporte = _
             New rep_reporte(Me.a_int_idRegistroSeleccionado, web.f_int_usuarioActual())
 
         tbc_columna.Controls.Add(New LiteralControl("<br/>"))
@@ -377,7 +377,7 @@ Partial Class frm_rep_reporte
         lbl_valor.CssClass = "lbl_textoInformacion"
         lbl_etiqueta.CssClass = "lbl_etiquetaInformacion"
         lbl_etiqueta.Text = res_metadata.rep_reporte_reporte & ": "
-        lbl_valor.Text = dta_tablaPrincipal.a_str_reporte
+        lbl_valor.Text = obj_registro.a_str_reporte
         tbc_columna.Controls.Add(lbl_etiqueta)
         tbc_columna.Controls.Add(New LiteralControl("<br/>"))
         tbc_columna.Controls.Add(lbl_valor)
@@ -388,11 +388,11 @@ Partial Class frm_rep_reporte
         lbl_valor.CssClass = "lbl_textoInformacion"
         lbl_etiqueta.CssClass = "lbl_etiquetaInformacion"
         lbl_etiqueta.Text = res_metadata.rep_reporte_reporte_codigo & ": "
-        lbl_valor.Text = dta_tablaPrincipal.a_str_reporte_codigo
+        lbl_valor.Text = obj_registro.a_str_reporte_codigo
         tbc_columna.Controls.Add(lbl_etiqueta)
         tbc_columna.Controls.Add(New LiteralControl("<br/>"))
         tbc_columna.Controls.Add(lbl_valor)
-        dta_tablaPrincipal = Nothing
+        obj_registro = Nothing
 
         tbr_fila.Controls.Add(tbc_columna)
         f_tbl_Informacion.Controls.Add(tbr_fila)
@@ -408,9 +408,9 @@ Partial Class frm_rep_reporte
         'ESTO SE HACE OBJECT POR MEDIO DE REFLECTION POR AHORA PARA NO ACOPLAR A SAMMCONTROL Y NO DEPENDER DE 
         'UN LLENADO POR SESSIONES
         Dim obj_control As Object = m_mvw.Controls.Item(m_mvw.ActiveViewIndex).FindControl(p_str_nombreControl)
-        Dim nfo_information As MethodInfo = obj_control.GetType().GetMethod("s_enlazar")
+        Dim nfo_metodo As MethodInfo = obj_control.GetType().GetMethod("s_enlazar")
         Try
-            nfo_information.Invoke(obj_control, New Object() {a_int_idRegistroSeleccionado})
+            nfo_metodo.Invoke(obj_control, New Object() {a_int_idRegistroSeleccionado})
         Catch exc_Exception As Exception
             Throw New Exception("Error no controlado: " & If(exc_Exception.InnerException, exc_Exception).Message, If(exc_Exception.InnerException, exc_Exception))
         End Try
@@ -446,26 +446,26 @@ Partial Class frm_rep_reporte
                 tbc_columna.ColumnSpan = 3
                 tbc_columna.CssClass = "tbl_marcoFormulario"
                 Dim str_nombreControl As String
-                Dim uc1 As System.Web.UI.Control
+                Dim ctl_control As System.Web.UI.Control
                 'se carga el control ascx con el formulario a mostrar
                 If dtr_Fila.Item("nombreControl") <> m_str_tabla Then
                     str_nombreControl = CType(dtr_Fila.Item("nombreControl"), String)
-                    uc1 = LoadControl("../../controles/rep/" & str_nombreControl & ".ascx")
+                    ctl_control = LoadControl("../../controles/rep/" & str_nombreControl & ".ascx")
                 Else
                     str_nombreControl = m_str_tabla
                     If web.f_str_leerPreferencia("samm_disposicionPantalla") <> "" AndAlso _
                        web.f_str_leerPreferencia("samm_disposicionPantalla") <> "1" Then
-                        uc1 = LoadControl("../../controles/formsH/" & str_nombreControl & ".ascx")
+                        ctl_control = LoadControl("../../controles/formsH/" & str_nombreControl & ".ascx")
                     Else
-                        uc1 = LoadControl("../../controles/formsV/" & str_nombreControl & ".ascx")
+                        ctl_control = LoadControl("../../controles/formsV/" & str_nombreControl & ".ascx")
                     End If
-                    m_obj_formulario = uc1
+                    m_obj_formulario = ctl_control
                     'se actualiza la grilla para cuando los formularios tengan posibilidades de crear registros
                     'se desencadene este evento
-                    AddHandler DirectCast(uc1, formularioASCX).ActualizaGrilla, AddressOf s_enlazarGrilla
+                    AddHandler DirectCast(ctl_control, formularioASCX).ActualizaGrilla, AddressOf s_enlazarGrilla
                 End If
-                uc1.ID = str_nombreControl
-                tbc_columna.Controls.Add(uc1)
+                ctl_control.ID = str_nombreControl
+                tbc_columna.Controls.Add(ctl_control)
                 tbr_fila.Controls.Add(tbc_columna)
                 tbl_espaciadorTab.Controls.Add(tbr_fila)
 
@@ -603,10 +603,10 @@ Partial Class frm_rep_reporte
                 If CType(e, CommandEventArgs).CommandArgument = "eliminar" Then
                     'se realiza esta operacion como un borrado logico
                     Dim str_error As String = ""
-                    Dim dta_tablaPrincipal As rep_reporte = New rep_reporte(web.f_int_usuarioActual())
-                    dta_tablaPrincipal.a_int_id = Me.a_int_idRegistroSeleccionado
-                    dta_tablaPrincipal.a_bol_active = False
-                    str_error = dta_tablaPrincipal.f_strActivar(Nothing)
+                    Dim obj_registro As rep_reporte = New rep_reporte(web.f_int_usuarioActual())
+                    obj_registro.a_int_id = Me.a_int_idRegistroSeleccionado
+                    obj_registro.a_bol_active = False
+                    str_error = obj_registro.f_strActivar(Nothing)
                     If str_error <> "" Then
                         Throw New Exception(str_error)
                     End If
