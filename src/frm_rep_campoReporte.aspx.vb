@@ -339,7 +339,6 @@ Inherits FormularioASPX
     Public Sub s_crearViews()
         'Obtenemos los tabs que vendran segun la tabla
         Dim dtt_informacion As DataTable = capadatos.samm_datos.gui_funcionalidad.f_dttgui_funcionalidades("id_tipofuncionalidad=" & GUI.enu_gui_tipoRegistro.TabForm & " and nombreControl='" & m_str_tabla.Replace("'", "''") & "'", "", "", "")
-        Dim int_cont As Integer = 0
 
         'Validamos si hay resultados en el datatable
         If dtt_informacion.Rows.Count > 0 Then
@@ -437,7 +436,6 @@ Inherits FormularioASPX
                 viw.Controls.Add(tbl_control)
 
                 m_mvw.Views.Add(viw)
-                int_cont += 1
             Next
 
             'Asiganmos el index a la primer vista creada siempre que exista

@@ -99,7 +99,7 @@ Partial Public Class frm_rep_categoria
         Response.Cookies.Add(l_coo_disposicionPantalla)
 
         'refresca la pagina
-        Response.Redirect(CStr(Request.RawUrl))
+        Response.Redirect(Request.RawUrl)
 
     End Sub
     Protected Sub Page_PreInit(sender As Object, e As EventArgs) _
@@ -251,7 +251,6 @@ Partial Public Class frm_rep_categoria
         End Try
     End Sub
     Sub s_crearViews()
-        Dim l_int_conteo As Integer = 0
         Dim l_dtt_detallesCarga As DataTable
         Dim l_ctl_control As Control
         Dim l_str_archivo As String
@@ -266,7 +265,7 @@ Partial Public Class frm_rep_categoria
         l_dtt_detallesCarga = capadatos.samm_datos.gui_funcionalidad.f_dttgui_funcionalidades("id_tipofuncionalidad=" & capadatos.GUI.enu_gui_tipoRegistro.TabForm & " and nombreControl='" & m_str_tabla.Replace("'", "''") & "'", "", "", "")
         If l_dtt_detallesCarga.Rows.Count > 0 Then
             l_int_idtab = CInt(l_dtt_detallesCarga.Rows(0).Item("id"))
-            l_dtt_detallesCarga = capadatos.samm_datos.gui_funcionalidad.f_dttgui_funcionalidades("id_tipofuncionalidad=" & capadatos.GUI.enu_gui_tipoRegistro.Tab & " and id_funcionalidad=" & CStr(l_int_idtab), "orden", "", "")
+            l_dtt_detallesCarga = capadatos.samm_datos.gui_funcionalidad.f_dttgui_funcionalidades("id_tipofuncionalidad=" & capadatos.GUI.enu_gui_tipoRegistro.Tab & " and id_funcionalidad=" & l_int_idtab, "orden", "", "")
             'se agrega el primer view obligado que tiene la info de él
             'se existen más detalles, se crean los otros views
             m_mvw = New MultiView
@@ -332,7 +331,6 @@ Partial Public Class frm_rep_categoria
                 l_mvw_multi.Controls.Add(l_tbl_tabla)
                 m_mvw.Views.Add(l_mvw_multi)
 
-                l_int_conteo += 1
             Next
             'se necesita inicializar el multiview
             m_mvw.ActiveViewIndex = 0
@@ -349,7 +347,7 @@ Partial Public Class frm_rep_categoria
                 l_str_filtro = CType(e, CommandEventArgs).CommandArgument
             ElseIf CType(e, CommandEventArgs).CommandName.ToLower = "guardarregistro" Then
                 l_str_filtro = griPrincipal.a_str_filtro
-                If CBool(Me.Session("columna_Ordenar") = "fechaModificacion" Or Me.Session("columna_Ordenar") = Nothing) Then
+                If Me.Session("columna_Ordenar") = "fechaModificacion" Or Me.Session("columna_Ordenar") = Nothing Then
                     griPrincipal.a_int_indiceSeleccionado = 0
                 End If
                 griPrincipal.a_int_valorSeleccionado = m_obj_formulario.a_int_idRegistroSeleccionado
@@ -370,7 +368,7 @@ Partial Public Class frm_rep_categoria
 
         griPrincipal.a_str_filtro = l_str_filtro
         griPrincipal.s_enlazar(l_dtt_lista, False)
-        If CBool(l_dtt_lista.Rows.Count() = 1 And Not m_obj_formulario.a_enu_estadoFormulario = enu_estadoFormulario.Insertar) Then
+        If l_dtt_lista.Rows.Count() = 1 And Not m_obj_formulario.a_enu_estadoFormulario = enu_estadoFormulario.Insertar Then
             griPrincipal.a_int_indiceSeleccionado = 0
             s_seleccionarItemGrilla(griPrincipal, New CommandEventArgs("seleccion", l_dtt_lista.Rows(0).Item("id")))
         Else

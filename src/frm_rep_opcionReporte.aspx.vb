@@ -172,7 +172,7 @@ Public Class frm_rep_opcionReporte
 
         Tabs.s_habilitarLinks(a_int_idRegistroSeleccionado)
         If m_bln_puedeEliminar Then
-            imbEliminar.Enabled = (Not (aplicacion.f_bln_registroPorDefecto(CStr(IIf(m_obj_formulario.a_str_uid Is Nothing, "", m_obj_formulario.a_str_uid)))))
+            imbEliminar.Enabled = Not aplicacion.f_bln_registroPorDefecto(CStr(IIf(m_obj_formulario.a_str_uid Is Nothing, "", m_obj_formulario.a_str_uid)))
         Else
             imbEliminar.Enabled = False
         End If
@@ -321,7 +321,6 @@ Public Class frm_rep_opcionReporte
     Public Sub s_crearViews()
         Dim l_dtb_funcionalidad As DataTable
         l_dtb_funcionalidad = capadatos.samm_datos.gui_funcionalidad.f_dttgui_funcionalidades("id_tipofuncionalidad=" & capadatos.GUI.enu_gui_tipoRegistro.TabForm & " and nombreControl='" & Me.m_str_tabla.Replace("'", "''") & "'") 'Construye el sql y ejecuta el llenado del datatable
-        Dim l_int_contador As Integer = 0
 
         If l_dtb_funcionalidad.Rows.Count > 0 Then
 
@@ -413,7 +412,6 @@ Public Class frm_rep_opcionReporte
                 l_obj_view.Controls.Add(l_tbl_elementosView)
                 m_mvw.Views.Add(l_obj_view)
 
-                l_int_contador = l_int_contador + 1
 
             Next
 
@@ -430,17 +428,17 @@ Public Class frm_rep_opcionReporte
             If CType(e, CommandEventArgs).CommandName.ToLower = "actualizagrilla" Then
                 l_str_filtro = CStr(CType(e, CommandEventArgs).CommandArgument)
             ElseIf CType(e, CommandEventArgs).CommandName.ToLower = "guardarregistro" Then
-                l_str_filtro = (Me.griPrincipal.a_str_filtro)
+                l_str_filtro = Me.griPrincipal.a_str_filtro
                 'Si se cambió la llave primaria, se debe seleccionar el primer registro
                 If Session("columna_Ordenar") = "fechaModificacion" Or Session("columna_Ordenar") = Nothing Then
                     griPrincipal.a_int_indiceSeleccionado = 0
                 End If
 
-                griPrincipal.a_int_valorSeleccionado = (m_obj_formulario.a_int_idRegistroSeleccionado)
+                griPrincipal.a_int_valorSeleccionado = m_obj_formulario.a_int_idRegistroSeleccionado
                 s_seleccionarItemGrilla(Me, New CommandEventArgs("", m_obj_formulario.a_int_idRegistroSeleccionado))
             End If
         Else
-            l_str_filtro = (Me.griPrincipal.a_str_filtro)
+            l_str_filtro = Me.griPrincipal.a_str_filtro
         End If
 
         If l_str_filtro Is Nothing Then

@@ -426,7 +426,6 @@ Partial Class frm_rep_reporte
                                     " and nombreControl='" & m_str_tabla.Replace("'", "''") & "'", "", "", "")
 
         'se recorre la tabla obteniendo los controles ascx que se deben cargar en el control tab
-        Dim i As Integer = 0
         If dta_funcionalidad.Rows.Count > 0 Then
             Dim int_idFormulario As Integer = CType(dta_funcionalidad.Rows(0)("id"), Integer)
             'ahora obtengo las funcionalidades tipo 1, las secciones de mi formulario
@@ -496,7 +495,6 @@ Partial Class frm_rep_reporte
                 tbl_espaciadorTab.Controls.Add(tbr_fila)
                 vw_vista.Controls.Add(tbl_espaciadorTab)
                 m_mvw.Views.Add(vw_vista)
-                i = i + 1
             Next
             m_mvw.ActiveViewIndex = 0
             m_mvw.ID = "mvw_secciones"
