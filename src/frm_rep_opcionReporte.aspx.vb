@@ -172,7 +172,7 @@ Public Class frm_rep_opcionReporte
 
         Tabs.s_habilitarLinks(a_int_idRegistroSeleccionado)
         If m_bln_puedeEliminar Then
-            imbEliminar.Enabled = Not aplicacion.f_bln_registroPorDefecto(CStr(IIf(m_obj_formulario.a_str_uid Is Nothing, "", m_obj_formulario.a_str_uid)))
+            imbEliminar.Enabled = Not Aplicacion.f_bln_registroPorDefecto(CStr(IIf(m_obj_formulario.a_str_uid Is Nothing, "", m_obj_formulario.a_str_uid)))
         Else
             imbEliminar.Enabled = False
         End If
@@ -207,7 +207,7 @@ Public Class frm_rep_opcionReporte
             imbNuevo.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.Path.Split("/"C)(Me.Request.Path.Split("/"C).Length - 1), ".aspx")(0), "crear")
             imbCompartir.Enabled = l_obj_seguridad.f_bln_tienePermiso(Split(Me.Request.Path.Split("/"C)(Me.Request.Path.Split("/"C).Length - 1), ".aspx")(0), "compartir")
         Else
-            If aplicacion.f_bol_tablaMultiempresa("rep_opcionReporte") Then
+            If Aplicacion.f_bol_tablaMultiempresa("rep_opcionReporte") Then
                 'Las tablas multiempresa no se pueden crear en una empresa NO hoja
                 imbNuevo.Enabled = False
             Else
@@ -455,10 +455,10 @@ Public Class frm_rep_opcionReporte
 
         l_dtb_tabla = capadatos.samm_datos.rep_opcionReporte.f_dttrep_opcionReportes(l_str_filtro, _
                                                                               " fechaModificacion DESC ", _
-                                                                              aplicacion.f_str_topBusquedas(l_str_filtro, griPrincipal.s_obtenerNumeroRegistros) _
+                                                                              Aplicacion.f_str_topBusquedas(l_str_filtro, griPrincipal.s_obtenerNumeroRegistros) _
                                                                               + web.f_str_columnasGrilla("rep_opcionReporte", _
                                                                                                           False, _
-                                                                                                             True), CStr(IIf(aplicacion.f_bol_tablaMultiempresa("rep_opcionReporte"), web.f_str_empresaActual(), "")))
+                                                                                                             True), CStr(IIf(Aplicacion.f_bol_tablaMultiempresa("rep_opcionReporte"), web.f_str_empresaActual(), "")))
 
         griPrincipal.a_str_filtro = l_str_filtro
 

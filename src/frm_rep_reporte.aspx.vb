@@ -4,8 +4,8 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Resources
 Imports System.Reflection
-imports Resources
-imports capadatos.samm_datos
+Imports Resources
+Imports capadatos.samm_datos
 
 #Region "web"
 Partial Class frm_rep_reporte
