@@ -15,16 +15,6 @@ Inherits FormularioASPX
     Private m_bln_puedeEliminar As Boolean
 
 #Region "Propiedades"
-    Protected ReadOnly Property Profile() As System.Web.Profile.DefaultProfile
-        Get
-            Return CType(Me.Context.Profile, System.Web.Profile.DefaultProfile)
-        End Get
-    End Property
-    Protected ReadOnly Property ApplicationInstance() As HttpApplication
-        Get
-            Return Me.Context.ApplicationInstance
-        End Get
-    End Property
     Public Property a_int_idRegistroSeleccionado() As Integer
         Get
             Return ViewState("a_int_idRegistroSeleccionado")

@@ -45,18 +45,6 @@ Public Class frm_rep_opcionReporte
         End Set
     End Property
 
-    Protected Shadows ReadOnly Property Profile() As System.Web.Profile.DefaultProfile
-        Get
-            Return DirectCast(Context.Profile, System.Web.Profile.DefaultProfile)
-        End Get
-    End Property
-
-    Protected Shadows ReadOnly Property ApplicationInstance() As System.Web.HttpApplication
-        Get
-            Return Context.ApplicationInstance
-        End Get
-    End Property
-
     Protected Sub Page_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
         'Se asigna el nombre de la tabla
         Me.m_str_tabla = Split(Me.Request.Path.Split("/"C)(Me.Request.Path.Split("/"C).Length - 1), ".aspx")(0)
